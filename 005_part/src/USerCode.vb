@@ -1,0 +1,88 @@
+Option Compare Text
+Imports Foxtable
+
+Public Module UserCode
+
+    Public Sub StartEdit(e As Foxtable.RowColEventArgs)
+        '有关参数e的详细说明请参考帮助文件
+    End Sub
+
+    Public Sub CellButtonClick(e As Foxtable.RowColEventArgs)
+        '有关参数e的详细说明请参考帮助文件
+        If e.Col.Name = "DataSource" Then
+            e.Cancel = True
+            '打开数据源设置窗体(窗体名根据你自己命名的为准)
+            Dim fm As Foxtable.Form
+            ' Cleared before the form opens, so an empty value afterwards means nothing was chosen
+            ' and the row is left unchanged.
+            Vars("Var_CellButton_DataSource_Value") = ""
+            fm = Forms("DataSource")
+            fm.Open(Int32.MaxValue, Int32.MaxValue)
+            '接收并传值
+            If Vars("Var_CellButton_DataSource_Value") = "" Then
+                Return
+            Else
+                e.Table.Current.Item("DataSource") = Vars("Var_CellButton_DataSource_Value")
+            End If
+
+        End If
+
+    End Sub
+
+    Public Sub AfterResizeColumn(e As RowColPositionEventArgs)
+        Dim str As String
+        Dim Col_name As String
+        Col_name = "ColsWidth_Sys_TemplateParameters"
+        str = ""
+        For Each column As Col In e.Table.Cols
+            str = str & column.Name & "|" & column.Width & "|"
+        Next
+        ' Drops the trailing "|". Two columns A (80) and B (120) give "A|80|B|120". This assumes
+        ' at least one column.
+        str = Left(str, Len(str) - 1)
+
+        ' Only an existing parameter row is updated; if none is found, the widths are not saved.
+        Dim dr As Foxtable.DataRow = DataTables("sys_Paramters").Find("pa_type = '" & Col_name & "'", "", 0)
+        If Not dr Is Nothing Then
+            dr.Item("pa_value") = str
+            dr.Save()
+        End If
+    End Sub
+
+    Public Sub DrawCell(e As Foxtable.DrawCellEventArgs)
+        '有关参数e的详细说明请参考帮助文件
+        Try
+            If e.Col.Name = "ReportIcon" Then
+                e.StartDraw()
+                Dim ReportName As String = e.Row("TemplateFileName")
+                Dim fi As New FileInfo(ReportName)
+                Dim t As String = fi.Extension
+                ' Option Compare Text makes the Select Case ignore case, so "Report.XLSX" gives
+                ' "XLSX" and still matches "xlsx".
+                t = t.Replace(".", "")
+                Dim file_icon As String
+                Select Case t
+                    Case "xls", "xlsx", "xlsm"
+                        file_icon = "std_file_extension_xls.png"
+                    Case "doc", "docx", "docm"
+                        file_icon = "std_file_extension_doc.png"
+                    Case "ppt", "pptx", "pptm"
+                        file_icon = "std_file_extension_ppt.png"
+                    Case "pdf"
+                        file_icon = "std_file_extension_pdf.png"
+                    Case "jpg", "jpeg", "png"
+                        file_icon = "std_file_extension_jpg.png"
+                    Case Else
+                        file_icon = "std_file_extension_unknown.png"
+                End Select
+                e.Graphics.DrawImage(GetImage(file_icon), e.X + 2, e.Y + 2, 16, 16)
+                ' The text is cleared so only the icon shows in the cell.
+                e.Text = ""
+                e.EndDraw()
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+End Module
