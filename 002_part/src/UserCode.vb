@@ -487,17 +487,16 @@ Public Module UserCode
 
         lbStatus.Items.Add("检测模型是否有错误...")
 
-        ' The file checks only record failure. Execution still carries on to open the workbook
-        ' below.
+        ' A missing file ends the check here: the check fails.
         If FileSys.FileExists(Vars("LM_DataSourceFile")) = False Then
             lbStatus.Items.Add("【数据来源】不存在,无法继续...")
             lbStatus.Items.Add("模型检测失败,①请检查数据源文件是否存在;②请检查模板文件是否存在;③请核对定位表单元格对应值是否正确(可以通过禁用一部分进行调试).")
-            retVal = False
+            Return False
         End If
         If FileSys.FileExists(Vars("LM_TemplateFileName")) = False Then
             lbStatus.Items.Add("【模板文件】不存在,无法继续...")
             lbStatus.Items.Add("模型检测失败,①请检查数据源文件是否存在;②请检查模板文件是否存在;③请核对定位表单元格对应值是否正确(可以通过禁用一部分进行调试).")
-            retVal = False
+            Return False
         End If
 
 
@@ -513,7 +512,7 @@ Public Module UserCode
 
 
         ' Because of Option Compare Text the name test ignores case. retVal ends up reflecting
-        ' only this search: a matching sheet sets it True even if a file check above set it False.
+        ' this search: True only when a sheet of that name is found.
         For Each xlsItem In xlsWorkBk.Worksheets
             lbStatus.Items.Add("正在检测表： " & xlsItem.Name & "...")
             If xlsItem.Name = Vars("LM_DataSourceTableName") Then
@@ -945,7 +944,7 @@ Public Module UserCode
                         For Each col As Foxtable.DataCol In row.DataTable.DataCols
                             If stInput(0, i).Value = col.Caption Then
                                 If col.Caption = Vars("Var_CheckText_En") Then
-                                    row(col.Name) = IIf(stInput(r, i).Value.trim = "TRUE", 0, 1)
+                                    row(col.Name) = IIf(stInput(r, i).Value.trim = "TRUE", 1, 0)
                                 Else
                                     row(col.Name) = stInput(r, i).Value
                                 End If
@@ -1098,6 +1097,139 @@ Public Module UserCode
     End Function
 #End Region
 
+
+#Region "路径转换"
+    ''' <summary>
+    ''' 路径转换: 模式0 把项目目录下的完整路径转为相对路径(以.\开头), 模式1 把这样的相对路径转回完整路径; 其它值原样返回.
+    ''' </summary>
+    ''' <param name="Args">路径, 模式(0或1)</param>
+    ''' <returns></returns>
+    ''' <remarks></remarks>
+    Function getAppPath(ByVal Args() As Object)
+        Dim path As String = Args(0) & ""
+        If Args(1) = 0 AndAlso path.StartsWith(ProjectPath) Then
+            Return ".\" & path.Substring(ProjectPath.Length)
+        ElseIf Args(1) = 1 AndAlso path.StartsWith(".\") Then
+            Return ProjectPath & path.Substring(2)
+        End If
+        Return path
+    End Function
+#End Region
+
+#Region "生成报表文件"
+    ''' <summary>
+    ''' 生成Excel报表: 把启用的定位值写入模板的单元格(如B3), 按命名规则保存到报表目录
+    ''' </summary>
+    ''' <param name="Args">工具栏事件, 数据行, 定位表</param>
+    ''' <returns></returns>
+    ''' <remarks></remarks>
+    Function createRpt_xls(ByVal Args() As Object)
+        Dim rowMain As Foxtable.Row = Args(1)
+        Dim tblCellPosition As Foxtable.WinForm.Table = Args(2)
+        Dim book As New Foxtable.XLS.Book(Vars("LM_TemplateFileName"))
+        Dim sheet As Foxtable.XLS.Sheet = book.Sheets(0)
+        For Each kv As KeyValuePair(Of String, String) In ReportValues(tblCellPosition, rowMain)
+            ' "B3" is column B (letters, A = 1) and row 3.
+            Dim cell As Match = Regex.Match(kv.Key, "^([A-Za-z]+)(\d+)$")
+            Dim col As Integer = 0
+            For Each c As Char In cell.Groups(1).Value.ToUpper()
+                col = col * 26 + Asc(c) - 64
+            Next
+            sheet(CInt(cell.Groups(2).Value) - 1, col - 1).Value = kv.Value
+        Next
+        book.Save(ReportFile(rowMain))
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' 生成Word报表: 每个勾选的数据行一份, 定位为书签名
+    ''' </summary>
+    Function createRpt_doc(ByVal Args() As Object)
+        Dim e As Foxtable.StripItemEventArgs = Args(0)
+        Dim wordApp As New Microsoft.Office.Interop.Word.Application
+        For Each rowMain As Foxtable.Row In TickedRows(e)
+            Dim doc As Microsoft.Office.Interop.Word.Document = wordApp.Documents.Open(Vars("LM_TemplateFileName"))
+            For Each kv As KeyValuePair(Of String, String) In ReportValues(e.Form.Controls("tblCellPosition"), rowMain)
+                doc.Bookmarks(kv.Key).Range.Text = kv.Value
+            Next
+            doc.SaveAs2(ReportFile(rowMain))
+            doc.Close()
+        Next
+        wordApp.Quit()
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' 生成PowerPoint报表: 每个勾选的数据行一份, 定位为形状名
+    ''' </summary>
+    Function createRpt_ppt(ByVal Args() As Object)
+        Dim e As Foxtable.StripItemEventArgs = Args(0)
+        Dim pptApp As New Microsoft.Office.Interop.PowerPoint.Application
+        For Each rowMain As Foxtable.Row In TickedRows(e)
+            Dim ppt As Microsoft.Office.Interop.PowerPoint.Presentation = pptApp.Presentations.Open(Vars("LM_TemplateFileName"))
+            For Each slide As Microsoft.Office.Interop.PowerPoint.Slide In ppt.Slides
+                For Each kv As KeyValuePair(Of String, String) In ReportValues(e.Form.Controls("tblCellPosition"), rowMain)
+                    slide.Shapes(kv.Key).TextFrame.TextRange.Text = kv.Value
+                Next
+            Next
+            ppt.SaveAs(ReportFile(rowMain))
+            ppt.Close()
+        Next
+        pptApp.Quit()
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' 生成PDF报表: 每个勾选的数据行一份, 定位为表单域名
+    ''' </summary>
+    Function createRpt_pdf(ByVal Args() As Object)
+        Dim e As Foxtable.StripItemEventArgs = Args(0)
+        For Each rowMain As Foxtable.Row In TickedRows(e)
+            Dim pdf As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(Vars("LM_TemplateFileName").Replace("\", "/"), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Modify)
+            For Each kv As KeyValuePair(Of String, String) In ReportValues(e.Form.Controls("tblCellPosition"), rowMain)
+                pdf.AcroForm.Fields(kv.Key).Value = New PdfSharp.Pdf.PdfString(kv.Value)
+            Next
+            pdf.AcroForm.Elements.SetBoolean("/NeedAppearances", True)
+            pdf.Save(ReportFile(rowMain).Replace("\", "/"))
+        Next
+        Return True
+    End Function
+
+    '勾选的数据行
+    Private Function TickedRows(ByVal e As Foxtable.StripItemEventArgs) As List(Of Foxtable.Row)
+        Dim tblData As Foxtable.WinForm.Table = e.Form.Controls("tblData")
+        Return tblData.Table.Rows.Where(Function(r) r(Vars("Var_CheckText_Cn"))).ToList()
+    End Function
+
+    '启用的定位及其值: [字段]换成数据行的值, 其它文字原样
+    Private Function ReportValues(ByVal tblCellPosition As Foxtable.WinForm.Table, ByVal rowMain As Foxtable.Row) As Dictionary(Of String, String)
+        Dim values As New Dictionary(Of String, String)
+        For Each rowPosition As Foxtable.Row In tblCellPosition.Table.Rows
+            If rowPosition("Enabled") Then
+                values(rowPosition("CellPosition")) = FillFields(rowPosition("CellValue"), rowMain)
+            End If
+        Next
+        Return values
+    End Function
+
+    Private Function FillFields(ByVal text As String, ByVal rowMain As Foxtable.Row) As String
+        Return Regex.Replace(text, "\[([^\[\]]+)\]", Function(m) rowMain(m.Groups(1).Value) & "")
+    End Function
+
+    '报表文件: 报表目录 + 命名规则(默认: 第一个数据列的值 + data) + 模板扩展名
+    Private Function ReportFile(ByVal rowMain As Foxtable.Row) As String
+        Dim rowModel As Foxtable.DataRow = DataTables("Sys_TemplateParameters").Find("_Identify = " & Vars("LM_Current_Identify"))
+        Dim rptName As String = rowModel("ReportNameRole")
+        If rptName = "" Then
+            rptName = rowMain(1) & "data"
+        Else
+            rptName = FillFields(rptName, rowMain)
+        End If
+        Dim rptPath As String = Functions.Execute("getAppPath", rowModel("RptPath"), 1)
+        System.IO.Directory.CreateDirectory(rptPath.Replace("\", "/"))
+        Return rptPath & rptName & System.IO.Path.GetExtension(Vars("LM_TemplateFileName"))
+    End Function
+#End Region
 
 #Region "获取工具栏"
     ''' <summary>

@@ -372,7 +372,7 @@ Public Module UserCode
 			Select Case e.Sender.name
 				Case "btnTableAdd"
 					mRow = mTable.Table.AddNew()
-					mRow("_Identify") = e.Form.Controls("txtIdentify").text
+					mRow("LMIdentify") = e.Form.Controls("txtIdentify").text
 				Case "btnTableAddMore"
 					' 5 is the default the input box shows. Rows are added only if the user
 					' confirms.
@@ -678,5 +678,115 @@ Public Module UserCode
 	End Sub
 	Public Sub AXYRAwauYIegPaP8A(ByVal e As Foxtable.ControlEventArgs)
 		MessageBox.Show(e.Sender.SelectedValue)
+	End Sub
+	'主窗体加载: 模型树, 样式, 语言标题, 面板位置和列宽
+	Public Sub LiumaMain_Load(ByVal e As Foxtable.FormEventArgs)
+		Functions.Execute("LiumaTree", e)
+		Functions.Execute("SetControlStyle", e.Form)
+		Functions.Execute("SetFormStripsStyle", e.Form)
+		Dim langRow As Foxtable.DataRow = DataTables("sys_Paramters").Find("pa_type = 'Language_Value' And pa_step = 1")
+		If langRow IsNot Nothing Then
+			Vars.Var("Current_Lang") = langRow("pa_value")
+		End If
+		Dim tbl As Foxtable.Table = e.Form.Controls("tblTemplate").Table
+		Functions.Execute("AEGQCRF74cTo2fuCa", tbl)
+		For Each splitName As String In {"left", "center"}
+			Dim mdr As Foxtable.DataRow = DataTables("sys_Paramters").Find("pa_type = 'SplitterDistance_main_" & splitName & "'")
+			If mdr IsNot Nothing AndAlso mdr("pa_value") <> "" Then
+				e.Form.Controls("split" & splitName).SplitterDistance = mdr("pa_value")
+			End If
+		Next
+		SetColsWidth(tbl, "ColsWidth_Sys_TemplateParameters")
+	End Sub
+	'主窗体关闭时清空临时表
+	Public Sub LiumaMain_Closed(ByVal e As Foxtable.FormEventArgs)
+		Functions.Execute("AOTJ12BsEmGNoXkfd")
+	End Sub
+	'双击模型树上的模型,打开编辑
+	Public Sub TreeView1_NodeOpen(ByVal e As Foxtable.ControlEventArgs)
+		Dim node As System.Windows.Forms.TreeNode = e.Sender.SelectedNode
+		If node Is Nothing OrElse Not node.Name.StartsWith("LMName-") Then
+			Return
+		End If
+		Dim tbl As Foxtable.Table = Tables("Sys_TemplateParameters")
+		tbl.Filter = ""
+		tbl.Position = tbl.Rows.FindIndex(Function(r) r("LMName") = node.Text)
+		OpenLiumaEdit(tbl.Current("_Identify"))
+	End Sub
+	'主窗体工具栏: 新建 删除 导出 导入 语言 PDF工具 自定义列
+	Public Sub LiumaMain_ToolBar(ByVal e As Foxtable.StripItemEventArgs)
+		Dim tbl As Foxtable.Table = Tables("Sys_TemplateParameters")
+		Select Case e.StripItem.Name
+			Case "mnuNew"
+				OpenLiumaEdit(0)
+				Forms("LiumaEdit").Strips("tbToolBar").Items("mnuCreateLiuma").PerformClick()
+			Case "mnuDelete"
+				If tbl.Current IsNot Nothing Then
+					Functions.Execute("AWD1YtEWUSXExFdcF", tbl.Current("_Identify"))
+					Functions.Execute("LiumaTree", e)
+				End If
+			Case "mnuExport"
+				If tbl.Current IsNot Nothing Then
+					Functions.Execute("AtHzMttgLkigLRlxd", tbl.Current("_Identify"))
+				End If
+			Case "mnuImport"
+				If Functions.Execute("AJq08n6X1nVyV5Opz") = True Then
+					Functions.Execute("LiumaTree", e)
+				End If
+			Case "mnuLanguage"
+				Forms("Language").Open()
+				Functions.Execute("AEGQCRF74cTo2fuCa", tbl)
+			Case "mnuPdfTools"
+				Forms("PdfTools").Open()
+			Case "mnuUserColumn"
+				Forms("UserColumn").Open()
+		End Select
+	End Sub
+	'打开模型编辑窗体,只显示该模型的定位
+	Private Sub OpenLiumaEdit(ByVal intIdentify As Integer)
+		Vars.Var("LM_Current_Identify") = intIdentify
+		Dim fm As Foxtable.WinForm.Form = Forms("LiumaEdit")
+		fm.Controls("txtIdentify").Text = intIdentify
+		fm.Controls("tblPosition").Table.Filter = "LMIdentify = " & intIdentify
+		fm.Open()
+	End Sub
+	'编辑窗体加载: 样式和定位表列宽
+	Public Sub LiumaEdit_Load(ByVal e As Foxtable.FormEventArgs)
+		Functions.Execute("SetFormStripsStyle", e.Form)
+		SetColsWidth(e.Form.Controls("tblPosition").Table, "ColsWidth_Sys_CellPosition")
+	End Sub
+	'按参数表设置列宽,值为"列名|宽度|列名|宽度"
+	Private Sub SetColsWidth(ByVal tbl As Foxtable.Table, ByVal paType As String)
+		Dim mdr As Foxtable.DataRow = DataTables("sys_Paramters").Find("pa_type = '" & paType & "'")
+		If mdr Is Nothing Then
+			Return
+		End If
+		Dim arr() As String = CStr(mdr("pa_value")).Split("|")
+		For i As Integer = 0 To arr.Length - 2 Step 2
+			tbl.Cols(arr(i)).Width = arr(i + 1)
+		Next
+	End Sub
+	'报表窗体加载: 取当前模型的模板,数据源和定位
+	Public Sub CreateReports_Load(ByVal e As Foxtable.FormEventArgs)
+		Dim rowModel As Foxtable.DataRow = DataTables("Sys_TemplateParameters").Find("_Identify = " & Vars.Var("LM_Current_Identify"))
+		Vars.Var("LM_TemplateFileName") = Functions.Execute("getAppPath", rowModel("TemplateFileName"), 1)
+		Vars.Var("LM_DataSourceFile") = Functions.Execute("getAppPath", rowModel("DataSource"), 1)
+		Vars.Var("LM_DataSourceTableName") = rowModel("DataSourceTable")
+		Dim tblCellPosition As Foxtable.Table = e.Form.Controls("tblCellPosition").Table
+		tblCellPosition.DataSource = DataTables("Sys_CellPosition")
+		tblCellPosition.Filter = "LMIdentify = " & Vars.Var("LM_Current_Identify")
+		e.Form.Text = "生成报表 - " & Vars.Var("LM_Current_LMName")
+		Functions.Execute("SetFormStripsStyle", e.Form)
+	End Sub
+	'报表窗体工具栏: 加载数据 检测 生成
+	Public Sub CreateReports_ToolBar(ByVal e As Foxtable.StripItemEventArgs)
+		Select Case e.StripItem.Name
+			Case "mnuLoadData"
+				Functions.Execute("A6hrKW0LedHHHgJGV", e, Vars.Var("LM_DataSourceFile"), Vars.Var("LM_DataSourceTableName"))
+			Case "mnuCheck"
+				Functions.Execute("AVYJy9rTFi8bDQ48n", e)
+			Case "mnuGenerate"
+				Functions.Execute("AE3U6KAXVvJRJrSVX", e, DataTables("Sys_TemplateParameters").Find("_Identify = " & Vars.Var("LM_Current_Identify")))
+		End Select
 	End Sub
 End Module
