@@ -1,6 +1,6 @@
 ' The start: does the host's part and no more. It opens the host stand-in on the project folder
 ' (the first argument, else "project" beside the repository), loads the five parts and opens LiumaMain.
-Module Start
+Public Module Start
     Public ReadOnly Parts As String() = {"App001", "App002", "App003", "App004", "App005"}
 
     <STAThread>

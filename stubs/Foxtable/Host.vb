@@ -63,7 +63,7 @@ Namespace Foxtable
                     Try
                         Return m.Invoke(Nothing, {makeArgs(m.GetParameters()(0).ParameterType)})
                     Catch ex As TargetInvocationException
-                        Throw ex.InnerException
+                        Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
                     End Try
                 End If
             Next
@@ -122,7 +122,7 @@ Namespace Foxtable
                     Try
                         Return m.Invoke(Nothing, New Object() {args})
                     Catch ex As TargetInvocationException
-                        Throw ex.InnerException
+                        Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
                     End Try
                 End If
             Next

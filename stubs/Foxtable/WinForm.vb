@@ -94,6 +94,13 @@ Namespace Foxtable
         ''' <summary>Joins each on.Event=Handler of a definition to the control's event.</summary>
         Private Shared Sub Bind(form As WinForm.Form, target As Object, sender As Object, o As Dictionary(Of String, String))
             For Each pair In o.Where(Function(p) p.Key.StartsWith("on."))
+                If pair.Key = "on.ItemClicked" Then
+                    ' An item's own Click is what a click and PerformClick both raise.
+                    For Each item As ToolStripItem In CType(target, WF.ToolStrip).Items
+                        Bind(form, item, sender, New Dictionary(Of String, String) From {{"on.Click", pair.Value}})
+                    Next
+                    Continue For
+                End If
                 Dim ev = target.GetType().GetEvent(pair.Key.Substring(3))
                 Dim handler As New Handler With {.Form = form, .Sender = sender, .Names = pair.Value.Split(","c)}
                 ev.AddEventHandler(target, [Delegate].CreateDelegate(ev.EventHandlerType, handler, GetType(Handler).GetMethod("Fire")))
@@ -113,7 +120,7 @@ Namespace Foxtable
                                        Dim e As FormEventArgs = Activator.CreateInstance(t)
                                        e.Form = view
                                        If TypeOf e Is ControlEventArgs Then CType(e, ControlEventArgs).Sender = Sender
-                                       If TypeOf args Is ToolStripItemClickedEventArgs Then CType(e, StripItemEventArgs).StripItem = CType(args, ToolStripItemClickedEventArgs).ClickedItem
+                                       If TypeOf e Is StripItemEventArgs Then CType(e, StripItemEventArgs).StripItem = s
                                        Return e
                                    End Function)
             Next
@@ -393,7 +400,7 @@ Namespace Foxtable.WinForm
                 Base.Maximum = value
             End Set
         End Property
-        Public Property Value As Integer
+        Public Shadows Property Value As Integer
             Get
                 Return Base.Value
             End Get
@@ -455,7 +462,10 @@ Namespace Foxtable.WinForm
             Table.Grids.Add(g)
             g.DataSource = Table.Source
             AddHandler g.DataBindingComplete, Sub() Table.ApplyCols()
-            AddHandler g.CurrentCellChanged, Sub() Table.Raise("AfterSelChange", New CellRangeChangeEventArgs)
+            AddHandler g.CurrentCellChanged,
+                Sub()
+                    If g.CurrentCell IsNot Nothing Then Table.Raise("AfterSelChange", New CellRangeChangeEventArgs)
+                End Sub
             AddHandler g.ColumnWidthChanged,
                 Sub(s, e)
                     If e.Column.Tag IsNot Nothing Then Return

@@ -98,7 +98,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
     Public Class Presentations
         Inherits List(Of Presentation)
-        Public Function Add(withWindow As Core.MsoTriState) As Presentation
+        Public Overloads Function Add(withWindow As Core.MsoTriState) As Presentation
             MyBase.Add(New Presentation)
             Return Last()
         End Function

@@ -1,0 +1,94 @@
+' Test helpers: a fresh copy of the project opened as the start does, and answers to modal windows.
+Imports System.IO
+Imports System.Reflection
+Imports Foxtable
+
+Public Module Helpers
+    Public Messages As New List(Of String)
+    Public Dir As String
+
+    ''' <summary>Opens the host on a fresh copy of the project, as the start does.</summary>
+    Public Sub OpenProject(Optional folder As String = Nothing)
+        For Each f In Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
+            f.Dispose()
+        Next
+        If folder Is Nothing Then
+            folder = Path.Combine(Path.GetTempPath(), "lm" & Guid.NewGuid().ToString("N"))
+            Dim source = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), "../../../../project"))
+            For Each f In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
+                Dim target = folder & f.Substring(source.Length)
+                Directory.CreateDirectory(Path.GetDirectoryName(target))
+                File.Copy(f, target)
+            Next
+        End If
+        Dir = folder
+        Messages.Clear()
+        Host.Open(folder, Start.Parts)
+    End Sub
+
+    ''' <summary>Opens LiumaMain as the start does and returns it.</summary>
+    Public Function StartMain() As WinForm.Form
+        Dim main = Forms("LiumaMain")
+        main.Open()
+        Return main
+    End Function
+
+    ''' <summary>Runs an action; message boxes that open are closed and their texts kept in Messages;
+    ''' every other modal window gets the next answer: a path for a file or folder dialog (Nothing
+    ''' cancels), or an action on the window.</summary>
+    Public Sub Answering(action As Action, ParamArray answers() As Object)
+        Dim queue As New Queue(Of Object)(answers)
+        Dim timer As New Timer With {.Interval = 100}
+        Dim answered As New HashSet(Of System.Windows.Forms.Form)
+        AddHandler timer.Tick,
+            Sub()
+                Dim f = Application.OpenForms.Cast(Of System.Windows.Forms.Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible AndAlso Not answered.Contains(x))
+                If f Is Nothing Then Return
+                answered.Add(f)
+                Dim all = BindingFlags.NonPublic Or BindingFlags.Instance
+                Dim text = f.GetType().GetField("msgbox_text", all)
+                If text IsNot Nothing Then
+                    Messages.Add(text.GetValue(f))
+                    f.Close()
+                    Return
+                End If
+                Dim answer = queue.Dequeue()
+                Dim owner = f.GetType().GetField("owner", all)?.GetValue(f)
+                If TypeOf answer Is Action(Of System.Windows.Forms.Form) Then
+                    CType(answer, Action(Of System.Windows.Forms.Form))(f)
+                ElseIf answer Is Nothing Then
+                    f.DialogResult = DialogResult.Cancel
+                ElseIf TypeOf owner Is FileDialog Then
+                    GetType(FileDialog).GetField("fileNameComboBox", all).GetValue(owner).Text = answer
+                    GetType(FileDialog).GetField("openSaveButton", all).GetValue(owner).PerformClick()
+                Else
+                    owner.SelectedPath = answer
+                    f.DialogResult = DialogResult.OK
+                End If
+            End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Raises a control's event as the user would (OnClick, OnDoubleClick, ...).</summary>
+    Public Sub Raise(control As Object, eventName As String, Optional args As EventArgs = Nothing)
+        Dim target = If(TypeOf control Is WinForm.Control, control.Base, control)
+        target.GetType().GetMethod("On" & eventName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {If(args, EventArgs.Empty)})
+    End Sub
+
+    Public Sub Click(form As WinForm.Form, name As String)
+        Raise(form.Controls(name), "Click")
+    End Sub
+
+    Public Sub ClickItem(form As WinForm.Form, strip As String, item As String)
+        form.Strips(strip).Items(item).PerformClick()
+    End Sub
+
+    Public Function Param(type As String) As String
+        Return DataTables("sys_Paramters").Find("pa_type = '" & type & "'")("pa_value")
+    End Function
+End Module
