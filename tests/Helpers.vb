@@ -52,10 +52,21 @@ Public Module Helpers
                     f.Close()
                     Return
                 End If
+                ' A window with no answer left is closed, and an answer that fails is kept as a message,
+                ' so that a test fails instead of waiting.
+                If queue.Count = 0 Then
+                    f.Close()
+                    Return
+                End If
                 Dim answer = queue.Dequeue()
                 Dim owner = f.GetType().GetField("owner", all)?.GetValue(f)
                 If TypeOf answer Is Action(Of System.Windows.Forms.Form) Then
-                    CType(answer, Action(Of System.Windows.Forms.Form))(f)
+                    Try
+                        CType(answer, Action(Of System.Windows.Forms.Form))(f)
+                    Catch ex As Exception
+                        Messages.Add("error: " & ex.Message)
+                        f.Close()
+                    End Try
                 ElseIf answer Is Nothing Then
                     f.DialogResult = DialogResult.Cancel
                 ElseIf TypeOf owner Is FileDialog Then
@@ -87,6 +98,19 @@ Public Module Helpers
     Public Sub ClickItem(form As WinForm.Form, strip As String, item As String)
         form.Strips(strip).Items(item).PerformClick()
     End Sub
+
+    ''' <summary>What an action prints (the host's reports).</summary>
+    Public Function Printed(action As Action) As String
+        Dim was = Console.Out
+        Dim out As New StringWriter
+        Console.SetOut(out)
+        Try
+            action()
+        Finally
+            Console.SetOut(was)
+        End Try
+        Return out.ToString()
+    End Function
 
     Public Function Param(type As String) As String
         Return DataTables("sys_Paramters").Find("pa_type = '" & type & "'")("pa_value")

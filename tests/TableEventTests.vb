@@ -22,5 +22,9 @@ Public Class TableEventTests
         OpenProject(Dir)
         Assert.StartsWith("LMName|150|", Param("ColsWidth_Sys_TemplateParameters"))
         Assert.Equal(150, StartMain().Controls("tblTemplate").Table.Cols("LMName").Width)
+        Dim edit = Forms("LiumaEdit")
+        edit.Open()
+        CType(edit.Controls("tblPosition").Base, DataGridView).Columns("CellPosition").Width = 90
+        Assert.Equal("LMIdentify|100|Enabled|100|CellPosition|90|DataSource|100|FieldName|100|CellValue|100", Param("ColsWidth_Sys_CellPosition"))
     End Sub
 End Class

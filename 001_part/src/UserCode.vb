@@ -6,7 +6,7 @@ Public Module UserCode
 
     Sub CurrentChanged(ByVal e As Foxtable.TableEventArgs)
         Try
-            Dim strComboList As String = ""
+            Dim strComboList As String = Functions.Execute("getDataSourceFields", Functions.Execute("getAppPath", Tables("Sys_TemplateParameters").Current("DataSource"), 1), Tables("Sys_TemplateParameters").Current("DataSourceTable"))
             Select Case e.Table.Current("DataSource")
                 Case "固定值"
                     e.Table.Cols("FieldName").ComboList = ""

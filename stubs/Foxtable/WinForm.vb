@@ -3,7 +3,7 @@
 ' that the definition names (by method name, in the parts).
 '   Form <name> [text=..] [size=w,h] [modal] [on.<Event>=Handler[,Handler]]
 '   <Type> <name> [in=parent[.page]] [at=x,y,w,h | dock=Fill|Top|Left|Right|Bottom] [text=..]
-'          [bind=Table.Column | bind=Table] [list=pa_type] [items=name:text,..] [hidden] [on.<Event>=..]
+'          [bind=Table.Column [oneway] | bind=Table] [list=pa_type] [items=name:text[:Handler],..] [hidden] [on.<Event>=..]
 Imports System.Reflection
 Imports WF = System.Windows.Forms
 
@@ -84,7 +84,7 @@ Namespace Foxtable
                 If b.Length = 1 Then
                     ctl.Table = Tables(b(0))
                 Else
-                    ctl.Base.DataBindings.Add("Text", Tables(b(0)).Source, b(1), True, DataSourceUpdateMode.OnPropertyChanged, "")
+                    ctl.Base.DataBindings.Add("Text", Tables(b(0)).Source, b(1), True, If(o.ContainsKey("oneway"), DataSourceUpdateMode.Never, DataSourceUpdateMode.OnPropertyChanged), "")
                 End If
             End If
             If TypeOf ctl Is WinForm.Table Then ctl.Attach()
