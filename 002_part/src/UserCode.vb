@@ -1184,6 +1184,10 @@ Public Module UserCode
     ''' </summary>
     Function createRpt_pdf(ByVal Args() As Object)
         Dim e As Foxtable.StripItemEventArgs = Args(0)
+        '表单域的外观需要字体, 没有设定时用PDFsharp自带的字体
+        If PdfSharp.Fonts.GlobalFontSettings.FontResolver Is Nothing Then
+            PdfSharp.Fonts.GlobalFontSettings.FontResolver = New PdfSharp.Snippets.Font.FailsafeFontResolver()
+        End If
         For Each rowMain As Foxtable.Row In TickedRows(e)
             Dim pdf As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(Vars("LM_TemplateFileName").Replace("\", "/"), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Modify)
             For Each kv As KeyValuePair(Of String, String) In ReportValues(e.Form.Controls("tblCellPosition"), rowMain)

@@ -1,0 +1,107 @@
+Imports System.IO
+Imports Foxtable
+Imports Xunit
+
+Public Class ReportTests
+    ''' <summary>The report window of the sample model (changed as given), data loaded, as the user opens it.</summary>
+    Private Shared Function OpenReports(Optional column As String = Nothing, Optional value As String = Nothing) As WinForm.Form
+        OpenProject()
+        If column IsNot Nothing Then DataTables("Sys_TemplateParameters").Find("_Identify = 1")(column) = value
+        Dim tree As System.Windows.Forms.TreeView = StartMain().Controls("TreeView1").Base
+        tree.SelectedNode = tree.Nodes(0).Nodes(0)
+        Raise(tree, "NodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(tree.SelectedNode, MouseButtons.Left, 2, 0, 0))
+        ClickItem(Forms("LiumaEdit"), "tbToolBar", "mnuReport")
+        Dim reports = Forms("CreateReports")
+        ClickItem(reports, "tbToolBar", "mnuLoadData")
+        Return reports
+    End Function
+
+    Private Shared Function Generate(reports As WinForm.Form) As Boolean
+        Return Functions.Execute("AE3U6KAXVvJRJrSVX", New StripItemEventArgs With {.Form = reports}, DataTables("Sys_TemplateParameters").Find("_Identify = 1"))
+    End Function
+
+    Private Shared Function Status(reports As WinForm.Form) As String
+        Dim list As WinForm.ListBox = reports.Controls("ListBox1")
+        Return String.Join(vbLf, list.Items.Cast(Of Object))
+    End Function
+
+    <Fact>
+    Public Sub DataIsLoadedTickedAndTicksCanBeFlipped()
+        Dim reports = OpenReports()
+        Dim tbl As Foxtable.Table = reports.Controls("tblData").Table
+        Assert.Equal({"选择", "姓名", "金额", "部门"}, tbl.Cols.Select(Function(c) c.Name))
+        Assert.All(tbl.Rows, Sub(r) Assert.True(r("选择")))
+        Click(reports, "btnInvert")
+        Assert.All(tbl.Rows, Sub(r) Assert.False(r("选择")))
+        reports.Controls("chkAll").Checked = True
+        Assert.All(tbl.Rows, Sub(r) Assert.True(r("选择")))
+    End Sub
+
+    <Fact>
+    Public Sub CheckPassesAndStopsOnAMissingDataFile()
+        Dim reports = OpenReports()
+        Dim e As New StripItemEventArgs With {.Form = reports}
+        Assert.True(Functions.Execute("AVYJy9rTFi8bDQ48n", e))
+        Assert.Contains("正在检测定位：B4", Status(reports))
+        Vars("LM_DataSourceFile") = Dir & "/none.xls"
+        Assert.False(Functions.Execute("AVYJy9rTFi8bDQ48n", e))
+        Assert.EndsWith("(可以通过禁用一部分进行调试).", Status(reports))
+    End Sub
+
+    <Fact>
+    Public Sub ExcelReportsForTickedRowsWithEnabledPositionsNamedByTheRule()
+        Dim reports = OpenReports("ReportNameRole", "[部门]-[姓名]")
+        reports.Controls("tblData").Table.Rows(1)("选择") = False
+        DataTables("Sys_CellPosition").Find("CellPosition = 'B3'")("Enabled") = False
+        ClickItem(reports, "tbToolBar", "mnuGenerate")
+        Assert.Equal({"研发-王五.xls", "销售-张三.xls"}, Directory.GetFiles(Dir & "/Reports").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        Dim sheet = New XLS.Book(Dir & "/Reports/销售-张三.xls").Sheets(0)
+        Assert.Equal({"张三", "", "已审核"}, {sheet(1, 1).Value, sheet(2, 1).Value, sheet(3, 1).Value})
+        Assert.StartsWith("Done.", Status(reports).Split(vbLf).Last())
+    End Sub
+
+    <Fact>
+    Public Sub ReportNameDefaultsToTheFirstColumnAndData()
+        Dim reports = OpenReports("ReportNameRole", "")
+        Assert.True(Generate(reports))
+        Assert.True(File.Exists(Dir & "/Reports/李四data.xls"))
+    End Sub
+
+    <Fact>
+    Public Sub WordAndPowerPointReportsAreWrittenFromTheirTemplates()
+        For Each ext In {".docx", ".pptx"}
+            Dim reports = OpenReports("TemplateFileName", ".\Samples\t" & ext)
+            File.WriteAllText(Dir & "/Samples/t" & ext, ext)
+            Assert.True(Generate(reports))
+            Assert.Equal(ext, File.ReadAllText(Dir & "/Reports/张三data" & ext))
+            Assert.Equal(3, Directory.GetFiles(Dir & "/Reports").Length)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PdfFormFieldsAreFilled()
+        Dim reports = OpenReports("TemplateFileName", ".\Samples\t.pdf")
+        Dim pdf As New PdfSharp.Pdf.PdfDocument()
+        pdf.AddPage()
+        Dim field As New PdfSharp.Pdf.PdfDictionary(pdf)
+        field.Elements.SetName("/FT", "/Tx")
+        field.Elements.SetString("/T", "B2")
+        pdf.Internals.AddObject(field)
+        Dim form As New PdfSharp.Pdf.PdfDictionary(pdf)
+        form.Elements("/Fields") = New PdfSharp.Pdf.PdfArray(pdf, field.Reference)
+        pdf.Internals.AddObject(form)
+        pdf.Internals.Catalog.Elements("/AcroForm") = form.Reference
+        pdf.Save(Dir & "/Samples/t.pdf")
+        DataTables("Sys_CellPosition").DeleteFor("CellPosition <> 'B2'")
+        Assert.True(Generate(reports))
+        Dim filled = PdfSharp.Pdf.IO.PdfReader.Open(Dir & "/Reports/王五data.pdf", PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Assert.Equal("王五", CType(filled.AcroForm.Fields("B2"), PdfSharp.Pdf.AcroForms.PdfTextField).Text)
+    End Sub
+
+    <Fact>
+    Public Sub OtherTemplateTypesAreRefused()
+        Dim reports = OpenReports("TemplateFileName", ".\Samples\t.txt")
+        Assert.False(Generate(reports))
+        Assert.StartsWith("The template file model that cannot be processed", Status(reports).Split(vbLf).Last())
+    End Sub
+End Class
