@@ -31,6 +31,7 @@ Public Class ReportTests
         Dim tbl As Foxtable.Table = reports.Controls("tblData").Table
         Assert.Equal({"选择", "姓名", "金额", "部门"}, tbl.Cols.Select(Function(c) c.Name))
         Assert.All(tbl.Rows, Sub(r) Assert.True(r("选择")))
+        Assert.Equal(3, CType(reports.Controls("tblData").Base, DataGridView).Rows.Count)
         Click(reports, "btnInvert")
         Assert.All(tbl.Rows, Sub(r) Assert.False(r("选择")))
         reports.Controls("chkAll").Checked = True

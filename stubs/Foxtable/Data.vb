@@ -204,6 +204,10 @@ Namespace Foxtable
                 Next
                 Source.DataSource = New DataView(value.Base)
                 Filter = ""
+                For Each g In Grids
+                    g.DataSource = Nothing
+                    g.DataSource = Source
+                Next
             End Set
         End Property
 
