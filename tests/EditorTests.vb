@@ -163,4 +163,25 @@ Public Class EditorTests
         Assert.Equal(".\Samples/data.xls", Tables("Sys_TemplateParameters").Current("DataSource"))
         Assert.Equal("姓名|金额|部门", edit.Controls("tblPosition").Table.Cols("FieldName").ComboList)
     End Sub
+
+    <Fact>
+    Public Sub CsvAndAccessFilesShowTheirOwnControls()
+        Dim edit = OpenSample()
+        File.WriteAllText(Dir & "/a.csv", "x")
+        File.WriteAllText(Dir & "/a.mdb", "x")
+        Dim csv, access As Boolean
+        Dim browse = New Action(Of System.Windows.Forms.Form)(
+            Sub(f)
+                Dim ds = Forms("DataSource")
+                Answering(Sub() Click(ds, "btnBrowse"), Dir & "/a.csv")
+                csv = ds.Controls("chkCsv").Visible
+                Answering(Sub() Click(ds, "btnBrowse"), Dir & "/a.mdb")
+                access = ds.Controls("pnlAccessUsrPwd").Visible
+                f.Close()
+            End Sub)
+        Answering(Sub() Click(edit, "btnDataSource"), browse)
+        Assert.True(csv)
+        Assert.True(access)
+        Assert.Equal("数据源无法连通! 尝试填入用户和密码,重试看看.", Messages.Last())
+    End Sub
 End Class

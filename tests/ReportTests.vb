@@ -105,4 +105,12 @@ Public Class ReportTests
         Assert.False(Generate(reports))
         Assert.StartsWith("The template file model that cannot be processed", Status(reports).Split(vbLf).Last())
     End Sub
+
+    <Fact>
+    Public Sub FieldNamesOfABookSheetAndXlsAvailable()
+        OpenProject()
+        Assert.Equal("姓名|金额|部门", Functions.Execute("AjXkmUBlTmoDa4B3x", "[" & Dir & "/Samples/data.xls]Sheet1"))
+        Assert.Null(Functions.Execute("AjXkmUBlTmoDa4B3x", "[" & Dir & "/Samples/data.xls]NoSheet"))
+        Assert.True(Functions.Execute("AVwJonihDszEzZkb2"))
+    End Sub
 End Class

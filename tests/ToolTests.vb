@@ -52,6 +52,7 @@ Public Class ToolTests
         Answering(Sub() Click(main, "btnShortcut"))
         Assert.Equal({"Created."}, Messages)
         Assert.Contains("Target=" & ApplicationPath & "DocMate-Project.exe", File.ReadAllText(shortcut))
+        File.Delete(shortcut)
     End Sub
 
     <Fact>
