@@ -366,11 +366,6 @@ Namespace Foxtable
                 Return List(key)
             End Get
         End Property
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
         Public Function GetEnumerator() As IEnumerator(Of Col) Implements IEnumerable(Of Col).GetEnumerator
             Return List.ToList().GetEnumerator()
         End Function
