@@ -3,15 +3,6 @@ Imports Foxtable
 Imports Xunit
 
 Public Class EditorTests
-    ''' <summary>The editor on the sample model, opened from the tree as the user does.</summary>
-    Private Shared Function OpenSample() As WinForm.Form
-        OpenProject()
-        Dim tree As System.Windows.Forms.TreeView = StartMain().Controls("TreeView1").Base
-        tree.SelectedNode = tree.Nodes(0).Nodes(0)
-        Raise(tree, "NodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(tree.SelectedNode, MouseButtons.Left, 2, 0, 0))
-        Return Forms("LiumaEdit")
-    End Function
-
     Private Shared Function Status(form As WinForm.Form) As String
         Return form.Strips("stStatusBar").Items("lblInfo1").Text
     End Function

@@ -33,6 +33,16 @@ Public Module Helpers
         Return main
     End Function
 
+    ''' <summary>The editor on the sample model (changed as given), opened from the tree as the user does.</summary>
+    Public Function OpenSample(Optional column As String = Nothing, Optional value As String = Nothing) As WinForm.Form
+        OpenProject()
+        If column IsNot Nothing Then DataTables("Sys_TemplateParameters").Find("_Identify = 1")(column) = value
+        Dim tree As System.Windows.Forms.TreeView = StartMain().Controls("TreeView1").Base
+        tree.SelectedNode = tree.Nodes(0).Nodes(0)
+        Raise(tree, "NodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(tree.SelectedNode, MouseButtons.Left, 2, 0, 0))
+        Return Forms("LiumaEdit")
+    End Function
+
     ''' <summary>Runs an action; message boxes that open are closed and their texts kept in Messages;
     ''' every other modal window gets the next answer: a path for a file or folder dialog (Nothing
     ''' cancels), or an action on the window.</summary>

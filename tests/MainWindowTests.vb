@@ -21,12 +21,7 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub OpeningAModelNodeShowsItInTheEditor()
-        OpenProject()
-        Dim tree As System.Windows.Forms.TreeView = StartMain().Controls("TreeView1").Base
-        Dim node = tree.Nodes(0).Nodes(0)
-        tree.SelectedNode = node
-        Raise(tree, "NodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 2, 0, 0))
-        Dim edit = Forms("LiumaEdit")
+        Dim edit = OpenSample()
         Assert.Equal("1", edit.Controls("txtIdentify").Text)
         Assert.Equal("示例模型", edit.Controls("txtLMName").Text)
         Assert.Equal(3, edit.Controls("tblPosition").Table.Rows.Count)

@@ -3,14 +3,9 @@ Imports Foxtable
 Imports Xunit
 
 Public Class ReportTests
-    ''' <summary>The report window of the sample model (changed as given), data loaded, as the user opens it.</summary>
+    ''' <summary>The report window of the sample model (changed as given), data loaded.</summary>
     Private Shared Function OpenReports(Optional column As String = Nothing, Optional value As String = Nothing) As WinForm.Form
-        OpenProject()
-        If column IsNot Nothing Then DataTables("Sys_TemplateParameters").Find("_Identify = 1")(column) = value
-        Dim tree As System.Windows.Forms.TreeView = StartMain().Controls("TreeView1").Base
-        tree.SelectedNode = tree.Nodes(0).Nodes(0)
-        Raise(tree, "NodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(tree.SelectedNode, MouseButtons.Left, 2, 0, 0))
-        ClickItem(Forms("LiumaEdit"), "tbToolBar", "mnuReport")
+        ClickItem(OpenSample(column, value), "tbToolBar", "mnuReport")
         Dim reports = Forms("CreateReports")
         ClickItem(reports, "tbToolBar", "mnuLoadData")
         Return reports
