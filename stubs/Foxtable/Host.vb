@@ -59,15 +59,19 @@ Namespace Foxtable
         Friend Function Run(part As Type, name As String, makeArgs As Func(Of Type, Object)) As Object
             For Each t In If(part Is Nothing, Parts, New List(Of Type) From {part})
                 Dim m = t.GetMethod(name, BindingFlags.Public Or BindingFlags.Static Or BindingFlags.IgnoreCase)
-                If m IsNot Nothing Then
-                    Try
-                        Return m.Invoke(Nothing, {makeArgs(m.GetParameters()(0).ParameterType)})
-                    Catch ex As TargetInvocationException
-                        Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-                    End Try
-                End If
+                If m IsNot Nothing Then Return Invoke(m, makeArgs(m.GetParameters()(0).ParameterType))
             Next
             Return Nothing
+        End Function
+
+        ''' <summary>Calls a part's method with its one argument; an error inside it is thrown as it is.</summary>
+        Friend Function Invoke(m As MethodInfo, arg As Object) As Object
+            Try
+                Return m.Invoke(Nothing, {arg})
+            Catch ex As TargetInvocationException
+                Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
+                Return Nothing
+            End Try
         End Function
 
         ''' <summary>Reports what the host did where a window would tell the user.</summary>
@@ -118,13 +122,7 @@ Namespace Foxtable
             Dim method = If(FunctionNames.ContainsKey(name), FunctionNames(name), name)
             For Each t In Parts
                 Dim m = t.GetMethod(method, BindingFlags.Public Or BindingFlags.Static Or BindingFlags.IgnoreCase, Nothing, {GetType(Object())}, Nothing)
-                If m IsNot Nothing Then
-                    Try
-                        Return m.Invoke(Nothing, New Object() {args})
-                    Catch ex As TargetInvocationException
-                        Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-                    End Try
-                End If
+                If m IsNot Nothing Then Return Invoke(m, args)
             Next
             Throw New MissingMethodException("Function " & name)
         End Function
