@@ -19,9 +19,8 @@ Public Class EditorTests
     <Fact>
     Public Sub ReportNeedsASavedModel()
         Dim edit = OpenSample()
-        ClickItem(edit, "tbToolBar", "mnuReport")
+        OnReports(edit, Sub(reports) Assert.Equal(3, reports.Controls("tblCellPosition").Table.Rows.Count))
         Assert.Equal("示例模型", Vars("LM_Current_LMName"))
-        Assert.Equal(3, Forms("CreateReports").Controls("tblCellPosition").Table.Rows.Count)
         edit.Controls("txtIdentify").Text = "0"
         Answering(Sub() ClickItem(edit, "tbToolBar", "mnuReport"))
         Assert.Equal({"未保存,无法输出报表."}, Messages)
@@ -39,6 +38,7 @@ Public Class EditorTests
                                                                f.AcceptButton.PerformClick()
                                                            End Sub))
         Click(edit, "btnTableInsert")
+        Assert.Equal(5, tbl.Current.Index)
         Click(edit, "btnTableCopy")
         Assert.Equal(8, tbl.Rows.Count)
         Click(edit, "btnTableDel")
@@ -78,16 +78,26 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub AClosedEditorLeavesItsTableToTheOpenOne()
+        OpenSample().Close()
+        Dim edit = OpenModel(0)
+        Dim grid As DataGridView = edit.Controls("tblPosition").Base
+        Answering(Sub() grid.CurrentCell = grid.Rows(1).Cells("CellPosition"))
+        Assert.Empty(Messages)
+        Assert.StartsWith("模板中的位置", Status(edit))
+    End Sub
+
+    <Fact>
     Public Sub ChosenPathsAreStoredRelativeAndFoldersEndWithBackslash()
         Dim edit = OpenSample()
         Dim current = Tables("Sys_TemplateParameters").Current
-        Answering(Sub() Click(edit, "btnTemplate"), Dir & "/Samples/data.xls")
-        Assert.Equal(".\Samples/data.xls", current("TemplateFileName"))
-        Answering(Sub() Click(edit, "btnRptPath"), Dir & "/Samples")
-        Assert.Equal(Dir & "/Samples\", current("RptPath"))
         edit.Controls("txtPicPath").Text = "pics"
         Raise(edit.Controls("txtPicPath"), "Validated")
         Assert.Equal("pics\", current("PicPath"))
+        Answering(Sub() Click(edit, "btnTemplate"), Dir & "/Samples/data.xls")
+        Assert.Equal(".\Samples/data.xls", edit.Controls("txtTemplateFileName").Text)
+        Answering(Sub() Click(edit, "btnRptPath"), Dir & "/Samples")
+        Assert.Equal(Dir & "/Samples\", current("RptPath"))
     End Sub
 
     <Fact>
@@ -104,6 +114,7 @@ Public Class EditorTests
         OpenProject()
         Dim grid As DataGridView = StartMain().Controls("tblTemplate").Base
         Dim current = Tables("Sys_TemplateParameters").Current
+        current("DataSourceTable") = "Old"
         Dim sheets As String = "", preview As Integer
         Dim pick = New Action(Of System.Windows.Forms.Form)(
             Sub(f)
@@ -120,7 +131,7 @@ Public Class EditorTests
         Answering(Sub() Raise(grid, "CellDoubleClick", cell), pick)
         Assert.Equal("Sheet1", sheets)
         Assert.Equal(3, preview)
-        Assert.Equal(Dir & "/Samples/data.xls", current("DataSource"))
+        Assert.Equal({Dir & "/Samples/data.xls", "Sheet1"}, {current("DataSource"), current("DataSourceTable")})
         Answering(Sub() Raise(grid, "CellDoubleClick", cell), New Action(Of System.Windows.Forms.Form)(Sub(f) f.Close()))
         Assert.Equal(Dir & "/Samples/data.xls", current("DataSource"))
         Dim account = New Action(Of System.Windows.Forms.Form)(
@@ -139,7 +150,7 @@ Public Class EditorTests
 
     <Fact>
     Public Sub DataFileChosenInTheDialogListsSheetsAndReloadsTheFieldList()
-        Dim edit = OpenSample()
+        Dim edit = OpenSample("DataSourceTable", "Old")
         edit.Controls("tblPosition").Table.Cols("FieldName").ComboList = ""
         Dim sheets As String = ""
         Dim browse = New Action(Of System.Windows.Forms.Form)(
@@ -147,11 +158,12 @@ Public Class EditorTests
                 Answering(Sub() Click(Forms("DataSource"), "btnBrowse"), Dir & "/Samples/data.xls")
                 Dim combo As WinForm.ComboBox = Forms("DataSource").Controls("ComboBox1")
                 sheets = String.Join("|", combo.Items.Cast(Of Object))
+                combo.Base.SelectedIndex = 0
                 f.Close()
             End Sub)
         Answering(Sub() Click(edit, "btnDataSource"), browse)
         Assert.Equal("Sheet1", sheets)
-        Assert.Equal(".\Samples/data.xls", Tables("Sys_TemplateParameters").Current("DataSource"))
+        Assert.Equal({".\Samples/data.xls", "Sheet1"}, {edit.Controls("txtDataSource").Text, edit.Controls("txtDataSourceTable").Text})
         Assert.Equal("姓名|金额|部门", edit.Controls("tblPosition").Table.Cols("FieldName").ComboList)
     End Sub
 
@@ -168,11 +180,11 @@ Public Class EditorTests
                 csv = ds.Controls("chkCsv").Visible
                 Answering(Sub() Click(ds, "btnBrowse"), Dir & "/a.mdb")
                 access = ds.Controls("pnlAccessUsrPwd").Visible
-                f.Close()
+                Answering(AddressOf f.Close)
             End Sub)
         Answering(Sub() Click(edit, "btnDataSource"), browse)
         Assert.True(csv)
         Assert.True(access)
-        Assert.Equal("数据源无法连通! 尝试填入用户和密码,重试看看.", Messages.Last())
+        Assert.Contains("数据源无法连通! 尝试填入用户和密码,重试看看.", Messages)
     End Sub
 End Class

@@ -2,10 +2,12 @@
 Imports System.IO
 Imports System.Reflection
 Imports Foxtable
+Imports Xunit
 
 Public Module Helpers
     Public Messages As New List(Of String)
     Public Dir As String
+    Private ReadOnly answered As New HashSet(Of System.Windows.Forms.Form)
 
     ''' <summary>Opens the host on a fresh copy of the project, as the start does.</summary>
     Public Sub OpenProject(Optional folder As String = Nothing)
@@ -37,19 +39,38 @@ Public Module Helpers
     Public Function OpenSample(Optional column As String = Nothing, Optional value As String = Nothing) As WinForm.Form
         OpenProject()
         If column IsNot Nothing Then DataTables("Sys_TemplateParameters").Find("_Identify = 1")(column) = value
-        Dim tree As System.Windows.Forms.TreeView = StartMain().Controls("TreeView1").Base
-        tree.SelectedNode = tree.Nodes(0).Nodes(0)
+        StartMain()
+        Return OpenModel(0)
+    End Function
+
+    ''' <summary>The editor on a model of the first type, opened from the tree as the user does.</summary>
+    Public Function OpenModel(index As Integer) As WinForm.Form
+        Dim tree As System.Windows.Forms.TreeView = Forms("LiumaMain").Controls("TreeView1").Base
+        tree.SelectedNode = tree.Nodes(0).Nodes(index)
         Raise(tree, "NodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(tree.SelectedNode, MouseButtons.Left, 2, 0, 0))
         Return Forms("LiumaEdit")
     End Function
 
+    ''' <summary>Clicks 报表 in the editor and runs the action on the report window (modal) before it is
+    ''' closed; the test fails unless the action ran to its end.</summary>
+    Public Sub OnReports(edit As WinForm.Form, action As Action(Of WinForm.Form))
+        Dim done = False
+        Answering(Sub() ClickItem(edit, "tbToolBar", "mnuReport"),
+                  New Action(Of System.Windows.Forms.Form)(Sub(f)
+                                                               Answering(Sub() action(Forms("CreateReports")))
+                                                               done = True
+                                                               f.Close()
+                                                           End Sub))
+        Assert.True(done, String.Join(vbLf, Messages))
+    End Sub
+
     ''' <summary>Runs an action; message boxes that open are closed and their texts kept in Messages;
     ''' every other modal window gets the next answer: a path for a file or folder dialog (Nothing
-    ''' cancels), or an action on the window.</summary>
+    ''' cancels), or an action on the window. A window once answered is left to that answer, also by
+    ''' a call nested in it (a message box that an action raises needs one).</summary>
     Public Sub Answering(action As Action, ParamArray answers() As Object)
         Dim queue As New Queue(Of Object)(answers)
         Dim timer As New Timer With {.Interval = 100}
-        Dim answered As New HashSet(Of System.Windows.Forms.Form)
         AddHandler timer.Tick,
             Sub()
                 Dim f = Application.OpenForms.Cast(Of System.Windows.Forms.Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible AndAlso Not answered.Contains(x))

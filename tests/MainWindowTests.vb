@@ -15,6 +15,7 @@ Public Class MainWindowTests
         Assert.Equal({"LMType-示例(LMName-示例模型)"}, Nodes(main))
         Dim row = DataTables("Sys_TemplateParameters").AddNew()
         row("LMName") = "无类型"
+        row("LMType") = ""
         Click(main, "btnRefresh")
         Assert.Equal({"LMType-示例(LMName-示例模型)", "LMName-无类型()"}, Nodes(main))
     End Sub

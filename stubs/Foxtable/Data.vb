@@ -32,7 +32,10 @@ Namespace Foxtable
             Me.Name = name
             File = ProjectPath & "Data/" & name & ".xml"
             Base.ReadXml(File)
+            ' An emptied text is stored as Null, however it is written; a value that code sets shows at once in the controls bound to its column.
+            AddHandler Base.ColumnChanging, Sub(s, e) If "".Equals(e.ProposedValue) Then e.ProposedValue = DBNull.Value
             AddHandler Base.ColumnChanged, Sub(s, e) Raise("DataColChanged", New DataColEventArgs With {.DataCol = New DataCol(e.Column), .DataRow = New DataRow(e.Row), .NewValue = e.ProposedValue})
+            AddHandler Base.ColumnChanged, Sub(s, e) Tables.Where(Function(t) t.DataTable Is Me).SelectMany(Function(t) t.Source.CurrencyManager.Bindings.Cast(Of Binding)).Where(Function(b) b.BindingMemberInfo.BindingField = e.Column.ColumnName).ToList().ForEach(Sub(b) b.ReadValue())
         End Sub
 
         Friend Sub Raise(name As String, args As Object)
@@ -108,7 +111,7 @@ Namespace Foxtable
                 Return If(Base.Table.Columns(col).DataType Is GetType(String), "", Nothing)
             End Get
             Set(value As Object)
-                If value Is Nothing OrElse (TypeOf value Is String AndAlso value = "" AndAlso Base.Table.Columns(col).DataType IsNot GetType(String)) Then value = DBNull.Value
+                If value Is Nothing Then value = DBNull.Value
                 Base(col) = value
             End Set
         End Property
@@ -255,11 +258,12 @@ Namespace Foxtable
             End Get
         End Property
 
-        Public Function AddNew(Optional count As Integer = 1) As Row
+        ''' <summary>Adds rows at the end, or before the given row.</summary>
+        Public Function AddNew(Optional count As Integer = 1, Optional before As System.Data.DataRow = Nothing) As Row
             Dim r As System.Data.DataRow = Nothing
             For i = 1 To count
                 r = _DataTable.Base.NewRow()
-                _DataTable.Base.Rows.Add(r)
+                _DataTable.Base.Rows.InsertAt(r, If(before Is Nothing, Integer.MaxValue, _DataTable.Base.Rows.IndexOf(before)))
                 If _Filter <> "" AndAlso r.Table.Columns.Contains("_Identify") Then
                     Added.Add(r("_Identify"))
                     Source.Filter = "(" & _Filter & ") Or _Identify In (" & String.Join(",", Added) & ")"
@@ -270,7 +274,7 @@ Namespace Foxtable
         End Function
 
         Public Function InsertNew() As Row
-            Return AddNew()
+            Return AddNew(1, Current?.Base)
         End Function
 
         Public Function Compute(expression As String, Optional filter As String = "") As Object

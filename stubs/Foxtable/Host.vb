@@ -55,14 +55,20 @@ Namespace Foxtable
             MainTable = Tables.Items.Values.FirstOrDefault()
         End Sub
 
-        ''' <summary>Runs a handler of the parts by name; the argument is made to the handler's parameter type.</summary>
-        Friend Function Run(part As Type, name As String, makeArgs As Func(Of Type, Object)) As Object
+        ''' <summary>Runs an event handler of the parts by name; the argument is made to the handler's parameter type.
+        ''' An error that the handler does not catch is shown, and the program goes on.</summary>
+        Friend Sub Run(part As Type, name As String, makeArgs As Func(Of Type, Object))
             For Each t In If(part Is Nothing, Parts, New List(Of Type) From {part})
                 Dim m = t.GetMethod(name, BindingFlags.Public Or BindingFlags.Static Or BindingFlags.IgnoreCase)
-                If m IsNot Nothing Then Return Invoke(m, makeArgs(m.GetParameters()(0).ParameterType))
+                If m Is Nothing Then Continue For
+                Try
+                    Invoke(m, makeArgs(m.GetParameters()(0).ParameterType))
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "Foxtable")
+                End Try
+                Return
             Next
-            Return Nothing
-        End Function
+        End Sub
 
         ''' <summary>Calls a part's method with its one argument; an error inside it is thrown as it is.</summary>
         Friend Function Invoke(m As MethodInfo, arg As Object) As Object

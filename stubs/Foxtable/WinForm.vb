@@ -3,7 +3,7 @@
 ' that the definition names (by method name, in the parts).
 '   Form <name> [text=..] [size=w,h] [modal] [on.<Event>=Handler[,Handler]]
 '   <Type> <name> [in=parent[.page]] [at=x,y,w,h | dock=Fill|Top|Left|Right|Bottom] [text=..]
-'          [bind=Table.Column [oneway] | bind=Table] [list=pa_type] [items=name:text[:Handler],..] [hidden] [on.<Event>=..]
+'          [bind=Table.Column | bind=Table] [list=pa_type] [items=name:text[:Handler],..] [hidden] [on.<Event>=..]
 Imports System.Reflection
 Imports WF = System.Windows.Forms
 
@@ -84,7 +84,8 @@ Namespace Foxtable
                 If b.Length = 1 Then
                     ctl.Table = Tables(b(0))
                 Else
-                    ctl.Base.DataBindings.Add("Text", Tables(b(0)).Source, b(1), True, If(o.ContainsKey("oneway"), DataSourceUpdateMode.Never, DataSourceUpdateMode.OnPropertyChanged), "")
+                    ctl.Base.DataBindings.Add("Text", Tables(b(0)).Source, b(1), True, DataSourceUpdateMode.OnPropertyChanged, "")
+                    AddHandler CType(ctl.Base, WF.Control).Disposed, Sub(s, e) CType(s, WF.Control).DataBindings.Clear()
                 End If
             End If
             If TypeOf ctl Is WinForm.Table Then ctl.Attach()
@@ -111,6 +112,7 @@ Namespace Foxtable
     Friend Class Handler
         Public Form As WinForm.Form, Sender As Object, Names As String()
         Public Sub Fire(s As Object, args As EventArgs)
+            If Form.Base.Disposing OrElse Form.Base.IsDisposed Then Return
             ' A control inside a panel looks up names in its panel first.
             Dim scope As WF.Control = If(TypeOf Sender Is WinForm.Control, CType(Sender, WinForm.Control).Base.Parent, Nothing)
             Dim view = If(TypeOf scope Is WF.Panel AndAlso Not TypeOf scope Is WF.TabPage AndAlso Not TypeOf scope Is SplitterPanel,
@@ -461,6 +463,12 @@ Namespace Foxtable.WinForm
             Dim g As DataGridView = Base
             Table.Grids.Add(g)
             g.DataSource = Table.Source
+            ' A grid closed with its form leaves its table.
+            AddHandler g.Disposed,
+                Sub()
+                    Table.Grids.Remove(g)
+                    g.DataSource = Nothing
+                End Sub
             AddHandler g.DataBindingComplete, Sub() Table.ApplyCols()
             AddHandler g.CurrentCellChanged,
                 Sub()
@@ -474,7 +482,11 @@ Namespace Foxtable.WinForm
                 End Sub
             AddHandler g.CellDoubleClick,
                 Sub(s, e)
-                    If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then Table.Raise("CellButtonClick", New RowColEventArgs With {.Col = Table.Cols(g.Columns(e.ColumnIndex).DataPropertyName), .Row = Table.Current})
+                    If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+                    Dim args As New RowColEventArgs With {.Col = Table.Cols(g.Columns(e.ColumnIndex).DataPropertyName), .Row = Table.Current}
+                    Table.Raise("CellButtonClick", args)
+                    ' Cancel: the cell is not edited (the click before the double-click began an edit).
+                    If args.Cancel Then g.CancelEdit()
                 End Sub
             AddHandler g.CellPainting,
                 Sub(s, e)
@@ -486,7 +498,7 @@ Namespace Foxtable.WinForm
                     Dim box = TryCast(e.Control, WF.TextBox)
                     If box Is Nothing Then Return
                     Dim list As New AutoCompleteStringCollection
-                    list.AddRange(Table.Cols(g.CurrentCell.OwningColumn.DataPropertyName).ComboList.Split("|"c))
+                    list.AddRange((Table.Cols(g.CurrentCell.OwningColumn.DataPropertyName).ComboList & "").Split("|"c))
                     box.AutoCompleteCustomSource = list
                     box.AutoCompleteSource = AutoCompleteSource.CustomSource
                     box.AutoCompleteMode = AutoCompleteMode.SuggestAppend
