@@ -80,9 +80,12 @@ Public Class EditorTests
     <Fact>
     Public Sub AClosedEditorLeavesItsTableToTheOpenOne()
         OpenSample().Close()
-        Dim edit = OpenModel(0)
-        Dim grid As DataGridView = edit.Controls("tblPosition").Base
-        Answering(Sub() grid.CurrentCell = grid.Rows(1).Cells("CellPosition"))
+        Dim edit As WinForm.Form = Nothing
+        Answering(Sub()
+                      edit = OpenModel(0)
+                      Dim grid As DataGridView = edit.Controls("tblPosition").Base
+                      grid.CurrentCell = grid.Rows(1).Cells("CellPosition")
+                  End Sub)
         Assert.Empty(Messages)
         Assert.StartsWith("模板中的位置", Status(edit))
     End Sub
