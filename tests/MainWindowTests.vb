@@ -49,6 +49,20 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub DeletingAModelWhoseNameIsInEditLeavesTheOthersAsTheyWere()
+        OpenProject()
+        DataTables("Sys_TemplateParameters").AddNew()("LMName") = "其它"
+        Dim main = StartMain()
+        Dim g As DataGridView = main.Controls("tblTemplate").Base
+        g.CurrentCell = g.Rows(0).Cells("LMName")
+        g.BeginEdit(True)
+        g.EditingControl.Text = "XX"
+        ClickItem(main, "tbToolBar", "mnuDelete")
+        g.CurrentCell = g.Rows(0).Cells("LMName")
+        Assert.Equal({"其它"}, DataTables("Sys_TemplateParameters").DataRows.Select(Function(r) r("LMName")))
+    End Sub
+
+    <Fact>
     Public Sub SplitterDistancesAreRememberedAcrossStarts()
         OpenProject()
         Dim main = StartMain()

@@ -53,10 +53,19 @@ Namespace Foxtable
 
         ''' <summary>Deletes the rows that match at once in the store.</summary>
         Public Sub DeleteFor(filter As String)
+            EndEdits()
             For Each r In Base.Select(filter)
                 r.Delete()
             Next
             Save()
+        End Sub
+
+        ''' <summary>Ends the edits of the grids that show this table, as the host does before it deletes rows.</summary>
+        Friend Sub EndEdits()
+            For Each t In Tables.Where(Function(x) x.DataTable Is Me)
+                t.Grids.ForEach(Sub(g) g.EndEdit())
+                t.Source.EndEdit()
+            Next
         End Sub
 
         Public Sub Save()
@@ -357,6 +366,7 @@ Namespace Foxtable
             Return copy
         End Function
         Public Sub Delete()
+            Table.DataTable.EndEdits()
             Base.Delete()
         End Sub
     End Class
