@@ -35,11 +35,13 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub CheckPassesAndStopsOnAMissingDataFile()
+    Public Sub CheckPassesAndFailsOnAMissingFile()
         WithData(Sub(reports)
                      Dim e As New StripItemEventArgs With {.Form = reports}
                      Assert.True(Functions.Execute("AVYJy9rTFi8bDQ48n", e))
                      Assert.Contains("正在检测定位：B4", Status(reports))
+                     Vars("LM_TemplateFileName") = Dir & "/none.docx"
+                     Assert.False(Functions.Execute("AVYJy9rTFi8bDQ48n", e))
                      Vars("LM_DataSourceFile") = Dir & "/none.xls"
                      Assert.False(Functions.Execute("AVYJy9rTFi8bDQ48n", e))
                      Assert.EndsWith("(可以通过禁用一部分进行调试).", Status(reports))

@@ -281,8 +281,8 @@ Public Module UserCode
                     bookName = arr(0) & ".xlsx"
                     bookName = bookName.Replace("[", "")
                     ' Split always returns at least one element. With no closing "]" there is only
-                    ' one, arr(1) throws, and the Catch returns Nothing.
-                    If arr.Length > 0 Then
+                    ' one, and the default sheet is used.
+                    If arr.Length > 1 Then
                         bookInfomation = arr(1)
                     End If
 
@@ -291,8 +291,10 @@ Public Module UserCode
                     Dim arr As String() = Regex.Split(path, ".xls]")
                     bookName = arr(0) & ".xls"
                     bookName = bookName.Replace("[", "")
-                    If arr.Length > 0 Then
+                    If arr.Length > 1 Then
                         bookInfomation = arr(1)
+                    Else
+                        bookName = path.Replace("[", "")
                     End If
 
                 End If
@@ -655,6 +657,7 @@ Public Module UserCode
             Case Else
 
                 lbStatus.Items.Add("The template file model that cannot be processed currently only supports several formats such as excel, word, powerpoint, pdf, etc.")
+                tblData.Table.Cols(Vars("Var_CheckText_Cn")).AllowEdit = True
                 Return False
 
         End Select
