@@ -118,7 +118,7 @@ Public Class EditorTests
         Dim grid As DataGridView = StartMain().Controls("tblTemplate").Base
         Dim current = Tables("Sys_TemplateParameters").Current
         current("DataSourceTable") = "Old"
-        Dim sheets As String = "", preview As Integer
+        Dim sheets As String = "", preview, temps As Integer
         Dim pick = New Action(Of System.Windows.Forms.Form)(
             Sub(f)
                 Dim ds = Forms("DataSource")
@@ -127,13 +127,16 @@ Public Class EditorTests
                 Dim combo As WinForm.ComboBox = ds.Controls("ComboBox1")
                 sheets = String.Join("|", combo.Items.Cast(Of Object))
                 combo.Base.SelectedIndex = 0
+                Raise(combo, "SelectedIndexChanged")
                 preview = ds.Controls("Table1").Table.Rows.Count
+                temps = DataTables.Count(Function(t) t.Name.StartsWith("TempTables_"))
                 Click(ds, "btnOK")
             End Sub)
         Dim cell = New DataGridViewCellEventArgs(grid.Columns("DataSource").Index, 0)
         Answering(Sub() Raise(grid, "CellDoubleClick", cell), pick)
         Assert.Equal("Sheet1", sheets)
         Assert.Equal(3, preview)
+        Assert.Equal(1, temps)
         Assert.Equal({Dir & "/Samples/data.xls", "Sheet1"}, {current("DataSource"), current("DataSourceTable")})
         Answering(Sub() Raise(grid, "CellDoubleClick", cell), New Action(Of System.Windows.Forms.Form)(Sub(f) f.Close()))
         Assert.Equal(Dir & "/Samples/data.xls", current("DataSource"))

@@ -52,11 +52,12 @@ Public Module UserCode
 	Public Sub ABzPqAdu6ZvQAWelB(ByVal e As Foxtable.ControlEventArgs)
 		Dim strRemark As String = ""
 		' Single quotes are doubled so the value cannot break out of the quoted filter expression.
-		' The "& ''" turns a null value into an empty string. A matching 'Model' row is expected
-		' to exist.
-		With DataTables("sys_Paramters").Find("pa_type = 'Model' And pa_value = '" & Replace(e.Sender.Value & "", "'", "''") & "'")
-			strRemark = !pa_remark
-		End With
+		' The "& ''" turns a null value into an empty string. With no matching 'Model' row (the
+		' selection cleared) the remark stays empty.
+		Dim mdr As Foxtable.DataRow = DataTables("sys_Paramters").Find("pa_type = 'Model' And pa_value = '" & Replace(e.Sender.Value & "", "'", "''") & "'")
+		If Not mdr Is Nothing Then
+			strRemark = mdr("pa_remark")
+		End If
 		e.Form.Strips("stStatusBar").Items("lblInfo1").Text = strRemark
 	End Sub
 	'刷新页面，加载TemplateParameters表
@@ -237,10 +238,11 @@ Public Module UserCode
 	'选择模板时响应，显示相关信息
 	Public Sub AN3VyPouk9FllCPiA(ByVal e As Foxtable.ControlEventArgs)
 		Dim strRemark As String = ""
-		' Same quoting as the model lookup. A matching 'PictureModel' row is expected to exist.
-		With DataTables("sys_Paramters").Find("pa_type = 'PictureModel' And pa_value = '" & Replace(e.Sender.Value & "", "'", "''") & "'")
-			strRemark = !pa_remark
-		End With
+		' Same quoting as the model lookup, and an empty remark when no 'PictureModel' row matches.
+		Dim mdr As Foxtable.DataRow = DataTables("sys_Paramters").Find("pa_type = 'PictureModel' And pa_value = '" & Replace(e.Sender.Value & "", "'", "''") & "'")
+		If Not mdr Is Nothing Then
+			strRemark = mdr("pa_remark")
+		End If
 		e.Form.Strips("stStatusBar").Items("lblInfo1").Text = strRemark
 	End Sub
 	'重命名按钮
@@ -314,8 +316,8 @@ Public Module UserCode
 					Next
 					MessageBox.Show(strTables)
 					' Same reversed, pipe-terminated build as the sheet list. With no tables the
-					' length is 0, and Left would be asked for -1 characters.
-					strTables = Left(strTables, Len(strTables) - 1)
+					' list stays empty.
+					strTables = Left(strTables, Math.Max(Len(strTables) - 1, 0))
 					comboSheet.ComboList() = strTables
 				End If
 			ElseIf filename.EndsWith(".txt") Or filename.EndsWith(".csv") Then
@@ -519,8 +521,16 @@ Public Module UserCode
 			imp.Import()
 
 			Dim tablein As Foxtable.WinForm.Table = e.Form.Controls("Table1")
+			' The earlier preview's table is dropped once the grid shows the new one.
+			Dim oldPreview As Foxtable.DataTable = tablein.Table.DataTable
 
 			tablein.Table.DataSource = DataTables(tmpTableName)
+			If oldPreview IsNot Nothing Then
+				Dim vAdoxBuilder As New Foxtable.ADOXBuilder()
+				vAdoxBuilder.Open()
+				vAdoxBuilder.DeleteTable(oldPreview.Name)
+				vAdoxBuilder.Close()
+			End If
 			' Only rows whose _Identify is below 101 are shown, which the label reports as the
 			' first 100 imported rows. The whole sheet is still imported into the temporary table.
 			tablein.Table.Filter = "[_Identify]<101"
@@ -584,7 +594,7 @@ Public Module UserCode
 					strTables = ta & "|" & strTables
 				Next
 				MessageBox.Show(strTables)
-				strTables = Left(strTables, Len(strTables) - 1)
+				strTables = Left(strTables, Math.Max(Len(strTables) - 1, 0))
 				comboSheet.ComboList() = strTables
 			End If
 		ElseIf datafile.EndsWith(".txt") Or datafile.EndsWith(".csv") Then
