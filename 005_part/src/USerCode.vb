@@ -81,7 +81,8 @@ Public Module UserCode
                 e.EndDraw()
             End If
         Catch ex As Exception
-
+            ' A template name that is no file name (empty) still ends the drawing that was started.
+            e.EndDraw()
         End Try
     End Sub
 
