@@ -127,14 +127,13 @@ Public Module UserCode
 	'上一步
 	Public Sub Aze8R3Rhe9P44UxK9(ByVal e As Foxtable.ControlEventArgs)
 		Dim mtabControl As Foxtable.WinForm.TabControl = e.Form.Controls("TabControl1")
-		Dim nextbtn As Foxtable.WinForm.Button = e.Form.Controls("btnPrev")
-		Dim prevbtn As Foxtable.WinForm.Button = e.Form.Controls("btnNext")
+		Dim prevbtn As Foxtable.WinForm.Button = e.Form.Controls("btnPrev")
+		Dim nextbtn As Foxtable.WinForm.Button = e.Form.Controls("btnNext")
 		Select Case mtabControl.SelectedIndex
 			Case 1
 				mtabControl.SelectedIndex = 0
-				' nextbtn holds btnPrev here. Arriving at tab 0 disables it because there is no
-				' earlier step.
-				nextbtn.Enabled = False
+				' Arriving at tab 0 disables btnPrev because there is no earlier step.
+				prevbtn.Enabled = False
 			Case 2
 				mtabControl.SelectedIndex = 1
 		End Select
@@ -266,8 +265,8 @@ Public Module UserCode
 		dlg.Filter = "数据文件(暂时只支持Excel)|*.xls;*.xlsx"
 		Dim comboSheet As Foxtable.WinForm.ComboBox = e.Form.Controls("ComboBox1")
 		If dlg.ShowDialog() = DialogResult.OK Then
-			Dim filename = CType(dlg.FileName, String)
-			Dim datafile = CType(dlg.FileName, String)
+			Dim filename = dlg.FileName
+			Dim datafile = dlg.FileName
 			' getAppPath is called with 0 before a picked path is stored, and with 1 before a
 			' stored path is opened or read.
 			datafile = Functions.Execute("getAppPath", datafile, 0)
@@ -348,7 +347,7 @@ Public Module UserCode
 		Dim dlg As New System.Windows.Forms.OpenFileDialog
 		dlg.Filter = "Excel文件|*.xls;*.xlsx;*.xlsm|Word文件|*.doc;*.docx;*.docm|PowerPoint文件|*.ppt;*.pptx;*.pptm"
 		If dlg.ShowDialog() = DialogResult.OK Then
-			Dim filename = CType(dlg.FileName, String)
+			Dim filename = dlg.FileName
 			filename = Functions.Execute("getAppPath", filename, 0)
 			Tables("Sys_TemplateParameters").Current("TemplateFileName") = filename
 		End If
@@ -510,11 +509,11 @@ Public Module UserCode
 			' preview never imports into a table an earlier preview created.
 			Dim tmpTableName As String = "TempTables_" & Rand.NextString(12)
 			Dim imp As New Importer
-			Dim filePath As String = CType(e.Form.Controls("TextBox1").text, String)
+			Dim filePath As String = e.Form.Controls("TextBox1").text
 
 			filePath = Functions.Execute("getAppPath", filePath, 1)
 			imp.SourcePath = filePath
-			imp.SourceTableName = CType(e.Sender.Value, String)
+			imp.SourceTableName = e.Sender.Value
 
 			imp.NewTableName = tmpTableName
 			imp.Format = "Excel"
@@ -619,14 +618,14 @@ Public Module UserCode
 		s = 28.346
 		sW = 33.86 * s
 		sH = 19.05 * s
-		Dim ppKeeping = mpptxApp.ActivePresentation.PageSetup
-		ppKeeping.SlideWidth = sW
-		ppKeeping.SlideHeight = sH
+		Dim pageSetup = mpptxApp.ActivePresentation.PageSetup
+		pageSetup.SlideWidth = sW
+		pageSetup.SlideHeight = sH
 		'幻灯片起始编号
-		ppKeeping.FirstSlideNumber = 1
+		pageSetup.FirstSlideNumber = 1
 		'幻灯片方向 - msoOrientationHorizontal - 1 横向。
-		ppKeeping.SlideOrientation = Microsoft.Office.Core.MsoOrientation.msoOrientationHorizontal
-		ppKeeping = Nothing
+		pageSetup.SlideOrientation = Microsoft.Office.Core.MsoOrientation.msoOrientationHorizontal
+		pageSetup = Nothing
 		mppt.Slides.Add(1, Microsoft.Office.Interop.PowerPoint.PpSlideLayout.ppLayoutTitle)
 	End Sub
 
@@ -642,13 +641,13 @@ Public Module UserCode
 	End Sub
 	Public Sub AFrFhZLgAMG9kg9Qn(ByVal e As Foxtable.ControlEventArgs)
 		Dim mtabControl As Foxtable.WinForm.TabControl = e.Form.Controls("TabControl1")
-		Dim nextbtn As Foxtable.WinForm.Button = e.Form.Controls("btnPrev")
-		Dim prevbtn As Foxtable.WinForm.Button = e.Form.Controls("btnNext")
+		Dim prevbtn As Foxtable.WinForm.Button = e.Form.Controls("btnPrev")
+		Dim nextbtn As Foxtable.WinForm.Button = e.Form.Controls("btnNext")
 		Select Case mtabControl.SelectedIndex
 			Case 0
 				mtabControl.SelectedIndex = 1
-				' nextbtn holds btnPrev. Leaving tab 0 makes it usable again.
-				nextbtn.Enabled = True
+				' Leaving tab 0 makes btnPrev usable again.
+				prevbtn.Enabled = True
 			Case 1
 				mtabControl.SelectedIndex = 2
 		End Select
