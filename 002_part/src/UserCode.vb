@@ -269,7 +269,7 @@ Public Module UserCode
             Dim path As String = Args(0)
             Dim bookName, strTemp As String
 
-            Dim bookInfomation As String = "Sheet1"
+            Dim sheetName As String = "Sheet1"
 
             ' The expected form is "[book.xlsx]Sheet". For example, "[C:\r\a.xlsx]Data" gives
             ' bookName "C:\r\a.xlsx" and sheet "Data". The "." in the split pattern is a regex
@@ -283,7 +283,7 @@ Public Module UserCode
                     ' Split always returns at least one element. With no closing "]" there is only
                     ' one, and the default sheet is used.
                     If arr.Length > 1 Then
-                        bookInfomation = arr(1)
+                        sheetName = arr(1)
                     End If
 
 
@@ -292,7 +292,7 @@ Public Module UserCode
                     bookName = arr(0) & ".xls"
                     bookName = bookName.Replace("[", "")
                     If arr.Length > 1 Then
-                        bookInfomation = arr(1)
+                        sheetName = arr(1)
                     Else
                         bookName = path.Replace("[", "")
                     End If
@@ -306,7 +306,7 @@ Public Module UserCode
 
 
             Dim sheet As Foxtable.XLS.Sheet
-            sheet = book.Sheets(bookInfomation)
+            sheet = book.Sheets(sheetName)
 
             ' Joins the first-row headers with "|". For example, headers A, B, C build "|A|B|C",
             ' which is trimmed to "A|B|C".
@@ -371,7 +371,7 @@ Public Module UserCode
 
         Dim _Form As Foxtable.WinForm.Form = Args(0)
 
-        Dim Font As String = "微软雅黑"
+        Dim fontName As String = "微软雅黑"
 
         ' A missing strip aborts the rest silently, so a missing tool bar also leaves the status
         ' bar unstyled.
@@ -379,15 +379,15 @@ Public Module UserCode
             Dim vStripControl As Object
 
             vStripControl = _Form.Strips("tbToolBar").BaseControl
-            vStripControl.RenderMode = 2
+            vStripControl.RenderMode = ToolStripRenderMode.Professional
             vStripControl.Height = 60
 
             vStripControl = _Form.Strips("stStatusBar").BaseControl
-            vStripControl.RenderMode = 3
+            vStripControl.RenderMode = ToolStripRenderMode.ManagerRenderMode
             ' AutoSize must be off or the Height of 20 does not take effect.
             vStripControl.AutoSize = False
             vStripControl.Height = 20
-            vStripControl.font = New Font(Font, 9.5)
+            vStripControl.font = New Font(fontName, 9.5)
 
 
         Catch ex As Exception
@@ -530,12 +530,12 @@ Public Module UserCode
 
 
         Dim dbFile As New Foxtable.FileInfo(Vars("LM_TemplateFileName"))
-        Dim fileExtion As String = dbFile.Extension.ToLower
+        Dim fileExtension As String = dbFile.Extension.ToLower
 
 
         Dim rowMain As Foxtable.Row
 
-        Select Case fileExtion
+        Select Case fileExtension
 
             Case ".xlsx", ".xls", ".xlsm"
 
@@ -617,9 +617,9 @@ Public Module UserCode
         ' The real extension is lowercased, so ".XLSX" matches and a name that merely contains
         ' ".xls" elsewhere does not.
         Dim dbFile As New Foxtable.FileInfo(Vars("LM_TemplateFileName"))
-        Dim fileExtion As String = dbFile.Extension.ToLower
+        Dim fileExtension As String = dbFile.Extension.ToLower
 
-        Select Case fileExtion
+        Select Case fileExtension
 
             Case ".xlsx", ".xls", ".xlsm"
 
@@ -695,9 +695,9 @@ Public Module UserCode
         tb.DeleteFor("_Identify = " & Args(0))
         tb = Nothing
 
-        Dim tbParamters As Foxtable.DataTable = DataTables("Sys_CellPosition")
-        tbParamters.DeleteFor("LMIdentify = " & Args(0))
-        tbParamters = Nothing
+        Dim tbCellPosition As Foxtable.DataTable = DataTables("Sys_CellPosition")
+        tbCellPosition.DeleteFor("LMIdentify = " & Args(0))
+        tbCellPosition = Nothing
 
     End Function
 #End Region
@@ -734,9 +734,9 @@ Public Module UserCode
 
     End Function
 
-#Region "brief description"
+#Region "设置表格列标题"
     ''' <summary>
-    ''' brief description
+    ''' 设置表格列标题: 按当前语言取列标题
     ''' </summary>
     ''' <param name="Args"></param>
     ''' <returns></returns>
@@ -983,7 +983,7 @@ Public Module UserCode
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function AHGQd13xagrnaE17T(ByVal Args() As Object)
-        Dim p As Object = Args(0)
+        Dim e As Object = Args(0)
 
         Dim Dt As Foxtable.DataTable = DataTables("Sys_TemplateParameters")
         ' Pending edits are saved first so the tree reflects values just typed.
@@ -997,7 +997,7 @@ Public Module UserCode
 
         Dim node As Foxtable.WinForm.TreeNode
 
-        Dim controlTv As Foxtable.WinForm.TreeView = p.Form.Controls("TreeView1")
+        Dim controlTv As Foxtable.WinForm.TreeView = e.Form.Controls("TreeView1")
 
         Dim value As String
 
@@ -1249,12 +1249,10 @@ Public Module UserCode
         Dim treView As Foxtable.WinForm.TreeView = Args(0)
         treView.Nodes.Clear()
 
-        Dim Node As Foxtable.WinForm.TreeNode
-
         ' The node keys identify each tool when a node is chosen.
-        Node = treView.Nodes.Add("tvnPDFs2PDF", "多个pdf合并成一个pdf", "file_extension_pdf.png")
-        Node = treView.Nodes.Add("tvnPDF2PDFs", "一个pdf拆分成多个pdf", "file_extension_pdfs.png")
-        Node = treView.Nodes.Add("tvnPDF2JPG", "pdf按页生成jpg图片", "file_extension_jpg.png")
+        treView.Nodes.Add("tvnPDFs2PDF", "多个pdf合并成一个pdf", "file_extension_pdf.png")
+        treView.Nodes.Add("tvnPDF2PDFs", "一个pdf拆分成多个pdf", "file_extension_pdfs.png")
+        treView.Nodes.Add("tvnPDF2JPG", "pdf按页生成jpg图片", "file_extension_jpg.png")
 
     End Function
 #End Region
