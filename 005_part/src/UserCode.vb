@@ -12,12 +12,10 @@ Public Module UserCode
         If e.Col.Name = "DataSource" Then
             e.Cancel = True
             '打开数据源设置窗体(窗体名根据你自己命名的为准)
-            Dim fm As Foxtable.Form
             ' Cleared before the form opens, so an empty value afterwards means nothing was chosen
             ' and the row is left unchanged.
             Vars("Var_CellButton_DataSource_Value") = ""
-            fm = Forms("DataSource")
-            fm.Open(Int32.MaxValue, Int32.MaxValue)
+            Forms("DataSource").Open(Int32.MaxValue, Int32.MaxValue)
             '接收并传值
             If Vars("Var_CellButton_DataSource_Value") = "" Then
                 Return
@@ -30,21 +28,21 @@ Public Module UserCode
     End Sub
 
     Public Sub AfterResizeColumn(e As RowColPositionEventArgs)
-        Dim str As String
-        Dim Col_name As String
-        Col_name = "ColsWidth_Sys_TemplateParameters"
-        str = ""
+        Dim ColWidths As String
+        Dim paType As String
+        paType = "ColsWidth_Sys_TemplateParameters"
+        ColWidths = ""
         For Each column As Col In e.Table.Cols
-            str = str & column.Name & "|" & column.Width & "|"
+            ColWidths = ColWidths & column.Name & "|" & column.Width & "|"
         Next
         ' Drops the trailing "|". Two columns A (80) and B (120) give "A|80|B|120". This assumes
         ' at least one column.
-        str = Left(str, Len(str) - 1)
+        ColWidths = Left(ColWidths, Len(ColWidths) - 1)
 
         ' Only an existing parameter row is updated; if none is found, the widths are not saved.
-        Dim dr As Foxtable.DataRow = DataTables("sys_Paramters").Find("pa_type = '" & Col_name & "'", "", 0)
+        Dim dr As Foxtable.DataRow = DataTables("sys_Paramters").Find("pa_type = '" & paType & "'", "", 0)
         If Not dr Is Nothing Then
-            dr.Item("pa_value") = str
+            dr.Item("pa_value") = ColWidths
             dr.Save()
         End If
     End Sub
@@ -54,8 +52,8 @@ Public Module UserCode
         Try
             If e.Col.Name = "ReportIcon" Then
                 e.StartDraw()
-                Dim ReportName As String = e.Row("TemplateFileName")
-                Dim fi As New FileInfo(ReportName)
+                Dim TemplateFileName As String = e.Row("TemplateFileName")
+                Dim fi As New FileInfo(TemplateFileName)
                 Dim t As String = fi.Extension
                 ' Option Compare Text makes the Select Case ignore case, so "Report.XLSX" gives
                 ' "XLSX" and still matches "xlsx".

@@ -129,6 +129,40 @@ Namespace Foxtable
         End Sub
     End Class
 
+    Public Class ControlList
+        Implements IEnumerable
+        Friend Form As WinForm.Form
+        Default Public ReadOnly Property Item(name As String) As Object
+            Get
+                For Each root In {Form.Scope, Form.Base}.Where(Function(r) r IsNot Nothing)
+                    Dim found = Find(root, name)
+                    If found IsNot Nothing Then Return found.Tag
+                Next
+                Throw New ArgumentException("No control " & name & " on " & Form.Name)
+            End Get
+        End Property
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return All(Form.Base).Select(Function(c) c.Tag).Where(Function(t) TypeOf t Is WinForm.Control).GetEnumerator()
+        End Function
+        ''' <summary>The control of that name nearest to the root (breadth first).</summary>
+        Friend Shared Function Find(root As WF.Control, name As String) As WF.Control
+            Dim level = root.Controls.Cast(Of WF.Control).ToList()
+            Do While level.Count > 0
+                Dim hit = level.FirstOrDefault(Function(c) String.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase))
+                If hit IsNot Nothing Then Return hit
+                level = level.SelectMany(Function(c) c.Controls.Cast(Of WF.Control)).ToList()
+            Loop
+            Return Nothing
+        End Function
+        Private Shared Function All(c As WF.Control) As IEnumerable(Of WF.Control)
+            Return c.Controls.Cast(Of WF.Control).SelectMany(Function(x) {x}.Concat(All(x)))
+        End Function
+    End Class
+
+End Namespace
+
+Namespace Foxtable.WinForm
+
     Public Class Form
         Public Property Name As String
         Public Base As WF.Form
@@ -170,44 +204,6 @@ Namespace Foxtable
         Public Sub Close()
             Base.Close()
         End Sub
-    End Class
-
-    Public Class ControlList
-        Implements IEnumerable
-        Friend Form As Form
-        Default Public ReadOnly Property Item(name As String) As Object
-            Get
-                For Each root In {Form.Scope, Form.Base}.Where(Function(r) r IsNot Nothing)
-                    Dim found = Find(root, name)
-                    If found IsNot Nothing Then Return found.Tag
-                Next
-                Throw New ArgumentException("No control " & name & " on " & Form.Name)
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return All(Form.Base).Select(Function(c) c.Tag).Where(Function(t) TypeOf t Is WinForm.Control).GetEnumerator()
-        End Function
-        ''' <summary>The control of that name nearest to the root (breadth first).</summary>
-        Friend Shared Function Find(root As WF.Control, name As String) As WF.Control
-            Dim level = root.Controls.Cast(Of WF.Control).ToList()
-            Do While level.Count > 0
-                Dim hit = level.FirstOrDefault(Function(c) String.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase))
-                If hit IsNot Nothing Then Return hit
-                level = level.SelectMany(Function(c) c.Controls.Cast(Of WF.Control)).ToList()
-            Loop
-            Return Nothing
-        End Function
-        Private Shared Function All(c As WF.Control) As IEnumerable(Of WF.Control)
-            Return c.Controls.Cast(Of WF.Control).SelectMany(Function(x) {x}.Concat(All(x)))
-        End Function
-    End Class
-
-End Namespace
-
-Namespace Foxtable.WinForm
-
-    Public Class Form
-        Inherits Foxtable.Form
     End Class
 
     ''' <summary>A host control around a real Windows Forms control (BaseControl).</summary>
